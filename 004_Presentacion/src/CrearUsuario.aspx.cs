@@ -1,0 +1,60 @@
+using System;
+using System.Web;
+using System.Web.UI;
+using System.Web.UI.WebControls;
+using BL;
+using DOMINIO;
+
+namespace Presentacion
+{
+    public partial class CrearUsuario : System.Web.UI.Page
+    {
+        EmpleadoBL empBL;
+        protected void Page_Load(object sender, EventArgs e)
+        {
+             empBL= new EmpleadoBL();
+          
+            
+
+        }
+
+        protected void btnBuscarByDNI_Click(object sender, EventArgs e)
+        {
+            
+                TextBox txtDni = CreateUserWizard1.CreateUserStep.ContentTemplateContainer.FindControl("txtDni") as TextBox;
+                TextBox TextBox1 = CreateUserWizard1.CreateUserStep.ContentTemplateContainer.FindControl("txtPersonal") as TextBox;
+                HiddenField hiCodEmpleado = CreateUserWizard1.CreateUserStep.ContentTemplateContainer.FindControl("hiCodEmpleado") as HiddenField;
+
+                Empleado empl = empBL.BuscarEmpleadoPorDni(int.Parse(txtDni.Text));
+                TextBox1.Text = empl.NombreCompleto;
+                hiCodEmpleado.Value = empl.Dni;
+
+        }
+
+        protected void btnBuscar_Click(object sender, EventArgs e)
+        {
+            TextBox txtusername = CreateUserWizard1.CreateUserStep.ContentTemplateContainer.FindControl("UserName") as TextBox;
+
+            if (txtusername != null)
+            {
+                lblUserName.Text = txtusername.Text;
+            }
+        }
+
+        protected void CreateUserWizard1_CreatedUser(object sender, EventArgs e)
+        {
+            TextBox txtDni = CreateUserWizard1.CreateUserStep.ContentTemplateContainer.FindControl("txtDni") as TextBox;
+            TextBox TextBox1 = CreateUserWizard1.CreateUserStep.ContentTemplateContainer.FindControl("txtPersonal") as TextBox;
+            HiddenField hiCodEmpleado = CreateUserWizard1.CreateUserStep.ContentTemplateContainer.FindControl("hiCodEmpleado") as HiddenField;
+
+            System.Web.Profile.ProfileBase profile = System.Web.Profile.ProfileBase.Create(CreateUserWizard1.UserName, true);
+            profile.SetPropertyValue("CodEmpleado", hiCodEmpleado.Value);
+            profile.SetPropertyValue("DNI", hiCodEmpleado.Value);
+            profile.SetPropertyValue("Empleado", TextBox1.Text);
+
+
+            profile.Save();
+        }
+
+    }
+}

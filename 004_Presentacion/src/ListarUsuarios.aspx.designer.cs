@@ -1,0 +1,7 @@
+namespace Presentacion
+{
+    public partial class ListarUsuarios
+    {
+        protected global::System.Web.UI.WebControls.GridView gvUsuarios;
+    }
+}

@@ -1,0 +1,86 @@
+using System;
+using System.Web;
+using System.Web.UI;
+using System.Web.UI.WebControls;
+using DOMINIO;
+
+namespace Presentacion
+{
+    public partial class frmCliente : System.Web.UI.Page
+    {
+        Cliente cli;
+
+        protected void Page_Load(object sender, EventArgs e)
+        {
+            if (!User.IsInRole("ventas") && !User.IsInRole("RecursosHumanos"))
+            {
+                Response.Redirect("Default.aspx");
+            }
+
+            if (!User.IsInRole("ventas") && !User.IsInRole("RecursosHumanos")) FormView1.Visible = false;
+
+
+            Object acc = Request.QueryString["acc"];
+            if (acc != null)
+            {
+                if (acc.ToString() == "editar")
+                {
+                    FormView1.ChangeMode(FormViewMode.Edit);
+                }
+
+                if (acc.ToString() == "eliminar")
+                {
+                    ObjectDataSource1.DataObjectTypeName = "";
+                    ObjectDataSource1.Delete();
+                    Response.Redirect("frmGestionarCliente.aspx");
+                }
+            }
+
+        }
+
+        protected void FormView1_ItemUpdated(object sender, FormViewUpdatedEventArgs e)
+        {
+            Response.Redirect("frmGestionarCliente.aspx");
+        }
+
+        protected void FormView1_ItemInserted(object sender, FormViewInsertedEventArgs e)
+        {
+            Response.Redirect("frmGestionarCliente.aspx");
+        }
+
+        protected void InsertButton_Click(object sender, EventArgs e)
+        {
+            TextBox txt= FormView1.FindControl("TipoClienteTextBox") as TextBox;
+            TextBox txt2 = FormView1.FindControl("DniRucTextBox") as TextBox;
+            
+            if (txt2.Text.Length == 11)
+            {
+                txt.Text = "Juridico";
+            }
+            else if (txt2.Text.Length == 8)
+            {
+                txt.Text = "Natural";
+            }
+            else
+                txt.Text = "";
+        }
+
+        protected void UpdateButton_Click(object sender, EventArgs e)
+        {
+            TextBox txt = FormView1.FindControl("TipoClienteTextBox") as TextBox;
+            TextBox txt2 = FormView1.FindControl("DniRucTextBox") as TextBox;
+
+            if (txt2.Text.Length == 11)
+            {
+                txt.Text = "Juridico";
+            }
+            else if (txt2.Text.Length == 8)
+            {
+                txt.Text = "Natural";
+            }
+            else
+                txt.Text = "";
+        }
+    }
+
+}

@@ -1,0 +1,29 @@
+using System;
+using System.Web;
+using System.Web.UI;
+using System.Web.UI.WebControls;
+
+namespace Presentacion
+{
+    public partial class frmGestionarProducto : System.Web.UI.Page
+    {
+        protected void Page_Load(object sender, EventArgs e)
+        {
+            if (!User.IsInRole("almacen") && !User.IsInRole("RecursosHumanos"))
+            {
+                GridView1.Visible = false;
+                txtBusca.Visible = false;
+                btnBuscar.Visible = false;
+                btnNuevo.Visible = false;
+                Label1.Visible = false;
+
+                Response.Redirect("Default.aspx");
+            }
+        }
+
+        protected void btnNuevo_Click(object sender, EventArgs e)
+        {
+            Response.Redirect("frmProducto.aspx");
+        }
+    }
+}

@@ -1,0 +1,30 @@
+using System;
+using System.Web;
+using System.Web.UI;
+using System.Web.UI.WebControls;
+
+namespace Presentacion
+{
+    public partial class frmGestionarProveedor : System.Web.UI.Page
+    {
+        protected void Page_Load(object sender, EventArgs e)
+        {
+
+            if (!User.IsInRole("compras")&& !User.IsInRole("RecursosHumanos"))
+            {
+                GridView1.Visible = false;
+                txtBusca.Visible = false;
+                btnBuscar.Visible = false;
+                btnNuevoProveedor.Visible = false;
+                Label1.Visible = false;
+
+                Response.Redirect("Default.aspx");
+            }
+        }
+
+        protected void btnNuevoProveedor_Click(object sender, EventArgs e)
+        {
+            Response.Redirect("frmProveedor.aspx");
+        }
+    }
+}

@@ -1,0 +1,316 @@
+using System;
+using System.Collections.Generic;
+using System.Linq;
+using System.Web;
+using System.Web.UI;
+using System.Web.UI.WebControls;
+using BL;
+using DOMINIO;
+using DAL;
+using System.Data.Sql;
+using System.Data.SqlClient;
+using System.Data;
+using System.Web.Security;
+using System.Web.Profile;
+using System.Web.Configuration;
+
+namespace Presentacion
+{
+    public partial class frmPedido : System.Web.UI.Page
+    {
+        private int band = 0;
+        private ProductoBL prodBL;
+        private EmpleadoBL empBL;
+        private ProveedorBL provBL;
+        private PedidoBL pedBL;
+        private Pedido pedido;
+        private DetallePedidoDAL detpedidoDAL;
+        public static int idProducto;
+        public static int idProveedor;
+        public static int idEmpleado;
+
+        protected void Page_Load(object sender, EventArgs e)
+        {
+            prodBL = new ProductoBL();
+            provBL = new ProveedorBL();
+            empBL = new EmpleadoBL();
+            pedBL = new PedidoBL();
+            detpedidoDAL = new DetallePedidoDAL();
+
+            Object acc = Request.QueryString["acc"];
+            Object IdPed = Request.QueryString["IdPed"];
+            txtFecha.Text = Convert.ToString(DateTime.Now);
+            if (!Page.IsPostBack)
+            {
+                if (acc != null)
+                {
+                    if (acc.ToString() == "editar")
+                    {
+                        band = 1;
+                        pedido = pedBL.BuscarPorID(int.Parse(IdPed.ToString()));
+                        PedidoDataBind(pedido);
+
+                    }
+                    if (acc.ToString() == "nuevo")
+                    {
+                        pedido = new Pedido { Id = 0, Fecha = System.DateTime.Now };
+                        PedidoDataBind(pedido);
+                        txtFecha.Text = Convert.ToString(DateTime.Now);
+                        txtProductoCant.Focus();
+
+                        ProfileBase propiedades = HttpContext.Current.Profile;
+                        idEmpleado = 12;
+                        txtEmpleado.Text = propiedades.GetPropertyValue("Empleado").ToString();
+
+
+                    }
+
+                }
+
+
+            }
+        }
+        private void PedidoDataBind(Pedido pedido)
+        {
+            Cache.Insert("pedido", pedido);
+            txtId.Text = pedido.Id.ToString();
+            txtFecha.Text = pedido.Fecha.ToShortDateString();
+
+            if (band == 1)
+            {
+                txtEmpleado.Text = pedido.EmpleadoA.NombreCompleto;
+
+                txtProveedorRuc.Text = pedido.ProveedorA.Ruc;
+                txtProveedorNomb.Text = pedido.ProveedorA.RazonSocial;
+                txtProveedorDirección.Text = pedido.ProveedorA.Direccion;
+
+                idEmpleado = pedido.IdEmpleado;
+                idProveedor = pedido.IdProveedor;
+            }
+            lblTotal.Text = String.Format("{0:c}", pedido.Total);
+
+            Total((pedido.Total).ToString());
+
+            gvDetalle.DataSource = pedido.Detalle;
+            gvDetalle.DataBind();
+        }
+        private void Total(string total)
+        {
+            Label lblTotal = (Label)gvDetalle.TemplateControl.FindControl(this.UniqueID + "lblTotalGrid");
+
+        }
+        protected void gvProducto_SelectedIndexChanged(object sender, EventArgs e)
+        {
+            idProducto = int.Parse(gvProducto.SelectedValue.ToString());
+            lblMensaje.Text = "Codigo de Producto: " + idProducto + ".";
+
+            Producto producto = prodBL.BuscarProductoPorCodigo(idProducto);
+            ProductoDataBind(producto);
+        }
+        private void ProductoDataBind(Producto producto)
+        {
+            if (producto != null)
+            {
+                txtProductoId.Text = producto.Id.ToString();
+                txtProductoDesc.Text = producto.Descripcion;
+                txtProductoPrec.Text = producto.Precio.ToString();
+                txtProductoCant.Text = "1";
+
+                Cache.Insert("producto", producto);
+
+            }
+            else
+            {
+                lblMensaje.Text = "El producto no encontrado";
+            }
+        }
+
+        protected void gvEmpleado_SelectedIndexChanged(object sender, EventArgs e)
+        {
+            idEmpleado = int.Parse(gvEmpleado.SelectedValue.ToString());
+            lblMensaje.Text = "Codigo de Empleado: " + idEmpleado + ".";
+
+            Empleado emp = empBL.BuscarEmpleadoPorCodigo(idEmpleado);
+            txtEmpleado.Text = emp.NombreCompleto;
+        }
+
+        protected void gvProveedor_SelectedIndexChanged(object sender, EventArgs e)
+        {
+            idProveedor = int.Parse(gvProveedor.SelectedValue.ToString());
+            lblMensaje.Text = "Codigo de Cliente: " + idProveedor + ".";
+
+            Proveedor pro = provBL.BuscarProveedorPorCodigo(idProveedor);
+            txtProveedorNomb.Text = pro.RazonSocial;
+            txtProveedorRuc.Text = pro.Ruc;
+            txtProveedorDirección.Text = pro.Direccion;
+        }
+
+        protected void btnAgregar_Click(object sender, EventArgs e)
+        {
+            if (txtProductoCant.Text != "")
+            {
+                Producto producto = (Producto)Cache.Get("producto");
+
+                producto = prodBL.BuscarProductoPorCodigo(idProducto);
+
+                DetallePedido det = new DetallePedido
+                {
+                    ProductoA = producto,
+                    IdProducto = producto.Id,
+                    Cantidad = decimal.Parse(txtProductoCant.Text),
+                    Precio = decimal.Parse(txtProductoPrec.Text),
+                    Activo = Boolean.Parse("True")
+
+                };
+                NewMethod();
+                var prod = pedido.Detalle.Where(det_ => det_.ProductoA.Id == producto.Id);
+
+                if (prod.SingleOrDefault() == null)
+                {
+                    pedido.Detalle.Add(det);
+                    pedido.Total = pedido.Detalle.Sum(dp => dp.Monto);
+                    gvDetalle.DataSource = pedido.Detalle;
+                    gvDetalle.DataBind();
+
+                    lblTotal.Text = pedido.Total.ToString();
+                    Cache.Insert("venta", pedido);
+
+                    Cache.Remove("producto");
+                    txtProductoId.Text = string.Empty;
+                    txtProductoDesc.Text = string.Empty;
+                    txtProductoCant.Text = string.Empty;
+                    txtProductoPrec.Text = string.Empty;
+                    lblMensaje.Text = "";
+                }
+                else
+                {
+                    lblMensaje.Text = "El producto ya se encuentra en el pedido";
+                }
+            }
+            else
+                lblMensaje.Text = "Ingrese un producto para agregarlo";
+        }
+
+        private void NewMethod()
+        {
+            pedido = (Pedido)Cache.Get("pedido");
+        }
+
+        protected void btnGuardar_Click(object sender, EventArgs e)
+        {
+            Pedido pedido = (Pedido)Cache.Get("pedido");
+
+            pedido.Id = int.Parse(txtId.Text);
+            pedido.Fecha = System.DateTime.Now;
+            pedido.Total = pedido.Detalle.Sum(dv => dv.Monto);
+            pedido.IdEmpleado =idEmpleado ;
+            pedido.IdProveedor = idProveedor;
+            pedido.Activo = Boolean.Parse("True");
+
+            List<DetallePedido> detQuitados = Cache.Get("Quitar detalles") as List<DetallePedido>;
+
+            pedBL.Guardar(pedido);
+
+            Response.Redirect("frmGestionarPedido.aspx");
+        }
+
+        protected void btnBuscaProdId_Click(object sender, EventArgs e)
+        {
+            if (txtProductoId.Text != "")
+            {
+                idProducto = int.Parse(txtProductoId.Text);
+
+                Producto producto = prodBL.BuscarProductoPorCodigo(idProducto);
+                ProductoDataBind(producto);
+            }
+            else
+                lblMensaje.Text = "ingrese codigo del producto!!!";
+        }
+
+        protected void btnDesactivar_Click(object sender, EventArgs e)
+        {
+            Pedido pedido = (Pedido)Cache.Get("pedido");
+
+            pedido.Id = int.Parse(txtId.Text);
+            pedido.Fecha = System.DateTime.Now;
+            pedido.Total = pedido.Detalle.Sum(dv => dv.Monto);
+            pedido.IdEmpleado = idEmpleado;
+            pedido.IdProveedor = idProveedor;
+            pedido.Activo = Boolean.Parse("False");
+
+
+            pedBL.Guardar(pedido);
+
+            Response.Redirect("frmGestionarPedido.aspx");
+        }
+
+        protected void gvDetalle_SelectedIndexChanged(object sender, EventArgs e)
+        {
+            NewMethod();
+            foreach (DetallePedido det in pedido.Detalle)
+            {
+                if (det.IdProducto == int.Parse(gvDetalle.SelectedValue.ToString()))
+                {
+                    det.Cantidad = 0;
+                    det.Activo = false;
+                }
+            }
+
+            pedido.Total = pedido.Detalle.Sum(dp => dp.Monto);
+
+            gvDetalle.DataSource = pedido.Detalle;
+            gvDetalle.DataBind();
+
+            lblTotal.Text = pedido.Total.ToString();
+            Cache.Insert("pedido", pedido);
+            Cache.Remove("producto");
+        }
+
+        protected void Button1_Click(object sender, EventArgs e)
+        {
+            Response.Redirect("frmPedido.aspx");
+        }
+
+        protected void gvDetalle_RowCommand(object sender, GridViewCommandEventArgs e)
+        {
+            int indice = int.Parse(e.CommandArgument.ToString());
+
+            if (e.CommandName == "Quitar")
+            {
+                Pedido pedido = Cache.Get("pedido") as Pedido;
+
+                if (pedido.Id > 0) // si el pedido ya existe en la BD
+                {
+                    // ELIMINAR EL DETALLE DE LA BASE DE DATOS
+                    detpedidoDAL.DeleteDetallePedido(pedido.Detalle[indice]);
+                }
+                // ELIMINAR EL DETALLE DEL OBJETO EN MEMORIA
+                pedido.Detalle.RemoveAt(indice);
+                
+                // RECALCULAR EL TOTAL Y ACTUALIZAR LA INTERFAZ
+                pedido.Total = pedido.Detalle.Sum(dv => dv.Monto);
+
+                PedidoDataBind(pedido);
+
+                Cache.Insert("pedido", pedido);
+            }
+            else if (e.CommandName == "Actualizar")
+            {
+                Pedido pedido = Cache.Get("pedido") as Pedido;
+
+                // TOMAR EL NUEVO VALOR DEL CONTROL
+                TextBox txtCantidad = (TextBox)gvDetalle.Rows[indice].FindControl("gvCantPed");
+                
+                // ACUTALIZAR ESE DATO EN EL OBJETO EN MEMORIA
+                pedido.Detalle[indice].Cantidad = decimal.Parse(txtCantidad.Text);
+                
+                // RECALCULAR EL TOTAL Y ACTUALIZAR LA INTERFAZ
+                pedido.Total = pedido.Detalle.Sum(dv => dv.Monto);
+                
+                PedidoDataBind(pedido);
+                
+                Cache.Insert("pedido", pedido);
+            }
+        }
+    }
+}
