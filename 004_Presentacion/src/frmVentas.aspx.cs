@@ -74,7 +74,7 @@ namespace Presentacion
             {
                 txtEmpleado.Text =venta.EmpleadoA.NombreCompleto;
                 txtClienteRuc.Text = venta.ClienteA.DniRuc;
-                txtClienteNomb.Text = venta.ClienteA.NombreCompleto;
+                txtClienteNomb.Text = venta.ClienteA.NombresComp;
                 txtClienteDirección.Text = venta.ClienteA.Direccion;
                 Session["idEmpleado"] = venta.IdEmpleado;
                 Session["idCliente"] = venta.IdCliente;

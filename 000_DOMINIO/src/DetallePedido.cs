@@ -1,0 +1,13 @@
+namespace DOMINIO
+{
+    public class DetallePedido
+    {
+        public int IdPedido { get; set; }
+        public int IdProducto { get; set; }
+        public Producto ProductoA { get; set; }
+        public decimal Cantidad { get; set; }
+        public decimal Precio { get; set; }
+        public bool Activo { get; set; }
+        public decimal Monto { get { return Cantidad * Precio; } }
+    }
+}
