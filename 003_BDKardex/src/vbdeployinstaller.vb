@@ -216,7 +216,7 @@ Imports System.IO
     Public Overrides Sub Install(ByVal stateSaver As IDictionary)
         MyBase.Install(stateSaver)
         ' Context.Parameters reads "/dbname=..." from the installer arguments. A missing key
-        ' yields Nothing.
-        AddDBTable(Me.Context.Parameters("dbname"))
+        ' yields Nothing, and so does a missing Context: Mono's installutil sets none.
+        AddDBTable(Me.Context?.Parameters("dbname"))
     End Sub
 End Class
