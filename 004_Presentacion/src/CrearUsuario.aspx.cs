@@ -27,7 +27,7 @@ namespace Presentacion
 
                 Empleado empl = empBL.BuscarEmpleadoPorDni(int.Parse(txtDni.Text));
                 TextBox1.Text = empl.NombreCompleto;
-                hiCodEmpleado.Value = empl.Dni;
+                hiCodEmpleado.Value = empl.Id.ToString();
 
         }
 
@@ -48,8 +48,8 @@ namespace Presentacion
             HiddenField hiCodEmpleado = CreateUserWizard1.CreateUserStep.ContentTemplateContainer.FindControl("hiCodEmpleado") as HiddenField;
 
             System.Web.Profile.ProfileBase profile = System.Web.Profile.ProfileBase.Create(CreateUserWizard1.UserName, true);
-            profile.SetPropertyValue("CodEmpleado", hiCodEmpleado.Value);
-            profile.SetPropertyValue("DNI", hiCodEmpleado.Value);
+            profile.SetPropertyValue("codEmpleado", hiCodEmpleado.Value);
+            profile.SetPropertyValue("DNI", txtDni.Text);
             profile.SetPropertyValue("Empleado", TextBox1.Text);
 
 
