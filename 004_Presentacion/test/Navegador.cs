@@ -13,7 +13,6 @@ namespace Presentacion.Tests
     {
         const string Sitio = "http://127.0.0.1:8080/";
         public const string Clave = "clave123";
-        static readonly HashSet<string> registrados = new HashSet<string>();
         readonly HttpClient http = new HttpClient(new HttpClientHandler { CookieContainer = new CookieContainer() });
 
         public string Url { get; private set; }
@@ -67,12 +66,10 @@ namespace Presentacion.Tests
         public static Navegador Como(string usuario)
         {
             var nav = new Navegador();
-            if (registrados.Add(usuario))
-            {
-                nav.Get("Account/Register.aspx");
-                nav.Post("UserName=" + usuario, "Password=" + Clave, "ConfirmPassword=" + Clave, "Email=" + usuario + "@kardex.pe", "StepNextButtonButton=x");
-            }
-            else nav.Entrar(usuario);
+            nav.Get("Account/Register.aspx");
+            nav.Post("UserName=" + usuario, "Password=" + Clave, "ConfirmPassword=" + Clave, "Email=" + usuario + "@kardex.pe", "StepNextButtonButton=x");
+            if (!nav.Html.Contains("Cerrar sesión"))
+                nav.Entrar(usuario);
             return nav;
         }
 
