@@ -59,7 +59,7 @@ namespace Presentacion
                         txtProductoCant.Focus();
 
                         ProfileBase propiedades = HttpContext.Current.Profile;
-                        idEmpleado = 12;
+                        idEmpleado = int.Parse(propiedades.GetPropertyValue("codEmpleado").ToString());
                         txtEmpleado.Text = propiedades.GetPropertyValue("Empleado").ToString();
 
 
@@ -268,7 +268,7 @@ namespace Presentacion
 
         protected void Button1_Click(object sender, EventArgs e)
         {
-            Response.Redirect("frmPedido.aspx");
+            Response.Redirect("frmPedido.aspx?acc=nuevo");
         }
 
         protected void gvDetalle_RowCommand(object sender, GridViewCommandEventArgs e)

@@ -55,7 +55,7 @@ namespace Presentacion
 
                         txtProductoCant.Focus();
                         System.Web.Profile.ProfileBase profile = HttpContext.Current.Profile;
-                        Session["idEmpleado"] = 12;
+                        Session["idEmpleado"] = int.Parse(profile.GetPropertyValue("codEmpleado").ToString());
                         txtEmpleado.Text = profile.GetPropertyValue("Empleado").ToString();
                         btnDesactivar.Visible = false ;
                     }
@@ -266,7 +266,7 @@ namespace Presentacion
 
         protected void Button1_Click(object sender, EventArgs e)
         {
-            Response.Redirect("frmVenta.aspx");
+            Response.Redirect("frmVenta.aspx?acc=nuevo");
         }
 
         protected void btnEmpleado_Click(object sender, EventArgs e)

@@ -44,9 +44,9 @@ namespace Presentacion.Tests
         }
 
         // A link or control that posts back through __doPostBack, named by the end of its name.
-        public string PostBack(string control, string argumento = "")
+        public string PostBack(string control, string argumento, params string[] campos)
         {
-            return Post("__EVENTTARGET=" + Nombre(control), "__EVENTARGUMENT=" + argumento);
+            return Post(campos.Concat(new[] { "__EVENTTARGET=" + Nombre(control), "__EVENTARGUMENT=" + argumento }).ToArray());
         }
 
         // The page's full name for a field or control, given the end of it.

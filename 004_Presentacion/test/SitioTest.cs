@@ -9,7 +9,7 @@ namespace Presentacion.Tests
         public void EntraSaleYRechazaClaveErrada()
         {
             var nav = Navegador.Como("ana");
-            nav.PostBack("HeadLoginStatus$ctl00");
+            nav.PostBack("HeadLoginStatus$ctl00", "");
             Assert.Contains("Iniciar sesión", nav.Html);
 
             nav.Entrar("ana", "otraclave");
