@@ -33,7 +33,7 @@ if [ "${1:-}" = start ]; then
   wait
 elif [ "${1:-}" = test ]; then
   tmp=$(mktemp -d)
-  trap 'kill ${pids[@]+"${pids[@]}"} 2>/dev/null || true; rm -rf "$tmp"' EXIT
+  trap 'kill ${pids[@]+"${pids[@]}"} 2>/dev/null; wait; rm -rf "$tmp"' EXIT
   sqlserver "$tmp/sqlserver"
   mkdir "$tmp/site" && cp -r 004_Presentacion/src/. "$tmp/site" && rm -rf "$tmp/site/App_Data" "$tmp/site/obj"
   site "$tmp/site"
