@@ -153,8 +153,7 @@ class Session(Stream net, string dir)
         var cmd = Sqlite(Map(m.Groups[3].Value));
         foreach (Match pm in Regex.Matches(m.Groups[2].Value, @"@(\w+)"))
             cmd.Parameters.AddWithValue("@" + pm.Groups[1].Value, args.GetValueOrDefault(pm.Groups[1].Value) ?? DBNull.Value);
-        try { Results(cmd, 0xFF); }
-        catch (SqliteException e) { Error(50000, e.Message); Done(0xFE, 2, 0, 0); return; }
+        Results(cmd, 0xFF);
         B(0x79);
         I32(0);
         Done(0xFE, 0, 0xE0, 0);
