@@ -13,6 +13,8 @@ namespace BL.Tests
         public void ClienteSeGuardaBuscaCambiaYBorra()
         {
             var bl = new ClienteBL();
+            // A save that the database refuses gives its connection back: app.config's pool holds one.
+            Assert.Throws<Exception>(() => bl.Guardar(new Cliente { NombresComp = "Sin Datos" }));
             bl.Guardar(new Cliente { NombresComp = "Ana Torres", DniRuc = "44444444", Direccion = "Av. Sol 1", Email = "ana@mail.pe", Telefono = "999111222", TipoCliente = "Natural" });
             Cliente cliente = bl.BuscarClientePorNombre("torres").Single();
             Assert.Equal("44444444", bl.BuscarClientePorCodigo(cliente.Id).DniRuc);

@@ -36,11 +36,13 @@ namespace DAL
             }
             catch (SqlException ex)
             {
+                // The rethrown exception keeps only the message, not the original stack.
                 throw new Exception("Error SQL: " + ex.Message);
             }
-            // Close runs only on success; after a SqlException the connection is left open, and
-            // the rethrown exception keeps only the message, not the original stack.
-            cnn.Close();
+            finally
+            {
+                cnn.Close();
+            }
         }
         public void DeleteCliente(int codigo)
         {
@@ -64,7 +66,10 @@ namespace DAL
             {
                 throw new Exception("Error SQL: " + ex.Message);
             }
-            cnn.Close();
+            finally
+            {
+                cnn.Close();
+            }
         }
         public Cliente BuscarClientePorCodigo(int codigo)
         {
@@ -105,23 +110,28 @@ namespace DAL
         /// </summary>
         private static List<Cliente> SelectFactory(SqlConnection cnx, SqlCommand cmd)
         {
-            cnx.Open();
-            SqlDataReader lector = cmd.ExecuteReader();
-
             List<Cliente> lista = new List<Cliente>();
-            while (lector.Read())
+            cnx.Open();
+            try
             {
-                Cliente cliente = new Cliente();
-                cliente.Id = lector.GetInt32(0);
-                cliente.NombresComp = lector.GetString(1);
-                cliente.DniRuc = lector.GetString(2);
-                cliente.Direccion = lector.GetString(3);
-                cliente.Email = lector.GetString(4);
-                cliente.Telefono = lector.GetString(5);
-                cliente.TipoCliente = lector.GetString(6);
-                lista.Add(cliente);
+                SqlDataReader lector = cmd.ExecuteReader();
+                while (lector.Read())
+                {
+                    Cliente cliente = new Cliente();
+                    cliente.Id = lector.GetInt32(0);
+                    cliente.NombresComp = lector.GetString(1);
+                    cliente.DniRuc = lector.GetString(2);
+                    cliente.Direccion = lector.GetString(3);
+                    cliente.Email = lector.GetString(4);
+                    cliente.Telefono = lector.GetString(5);
+                    cliente.TipoCliente = lector.GetString(6);
+                    lista.Add(cliente);
+                }
             }
-            cnx.Close();
+            finally
+            {
+                cnx.Close();
+            }
             return lista;
         }
     }

@@ -30,7 +30,10 @@ namespace DAL
             {
                 throw new Exception("Error SQL: " + ex.Message);
             }
-            cnn.Close();
+            finally
+            {
+                cnn.Close();
+            }
         }
     }
 }

@@ -29,7 +29,10 @@ namespace DAL
             {
                 throw new Exception("Error SQL: " + ex.Message);
             }
-            cnn.Close();
+            finally
+            {
+                cnn.Close();
+            }
         }
         public Empleado BuscarEmpleadoPorCodigo(int codigo)
         {
@@ -71,19 +74,24 @@ namespace DAL
         /// </summary>
         private static List<Empleado> SelectFactory(SqlConnection cnx, SqlCommand cmd)
         {
-            cnx.Open();
-            SqlDataReader lector = cmd.ExecuteReader();
-
             List<Empleado> lista = new List<Empleado>();
-            while (lector.Read())
+            cnx.Open();
+            try
             {
-                Empleado empleado = new Empleado();
-                empleado.Id = lector.GetInt32(0);
-                empleado.NombreCompleto = lector.GetString(1);
-                empleado.Dni = lector.GetString(2);
-                lista.Add(empleado);
+                SqlDataReader lector = cmd.ExecuteReader();
+                while (lector.Read())
+                {
+                    Empleado empleado = new Empleado();
+                    empleado.Id = lector.GetInt32(0);
+                    empleado.NombreCompleto = lector.GetString(1);
+                    empleado.Dni = lector.GetString(2);
+                    lista.Add(empleado);
+                }
             }
-            cnx.Close();
+            finally
+            {
+                cnx.Close();
+            }
             return lista;
         }
     }

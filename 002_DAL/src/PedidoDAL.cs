@@ -48,7 +48,10 @@ namespace DAL
             {
                 throw new Exception("Error SQL: " + ex.Message);
             }
-            cnn.Close();
+            finally
+            {
+                cnn.Close();
+            }
         }
         public List<Pedido> BuscarPedidos()
         {
@@ -77,19 +80,25 @@ namespace DAL
             cmd.Parameters.AddWithValue("@IdPedido", Id);
 
             cnn.Open();
-            SqlDataReader lector = cmd.ExecuteReader();
-            while (lector.Read())
+            try
             {
-                DetallePedido det = new DetallePedido();
-                det.IdPedido = lector.GetInt32(0);
-                det.IdProducto = lector.GetInt32(1);
-                det.Cantidad = lector.GetDecimal(2);
-                det.Precio = lector.GetDecimal(3);
-                det.Activo = lector.GetBoolean(4);
-                det.ProductoA = new Producto { Id = det.IdProducto, Descripcion = lector.GetString(5), Precio = lector.GetDecimal(6) };
-                pedido.Detalle.Add(det);
+                SqlDataReader lector = cmd.ExecuteReader();
+                while (lector.Read())
+                {
+                    DetallePedido det = new DetallePedido();
+                    det.IdPedido = lector.GetInt32(0);
+                    det.IdProducto = lector.GetInt32(1);
+                    det.Cantidad = lector.GetDecimal(2);
+                    det.Precio = lector.GetDecimal(3);
+                    det.Activo = lector.GetBoolean(4);
+                    det.ProductoA = new Producto { Id = det.IdProducto, Descripcion = lector.GetString(5), Precio = lector.GetDecimal(6) };
+                    pedido.Detalle.Add(det);
+                }
             }
-            cnn.Close();
+            finally
+            {
+                cnn.Close();
+            }
             return pedido;
         }
         public List<Pedido> BuscarPorProveedor(string nombre)
@@ -108,22 +117,27 @@ namespace DAL
         /// </summary>
         private static List<Pedido> SelectFactory(SqlConnection cnx, SqlCommand cmd)
         {
-            cnx.Open();
-            SqlDataReader lector = cmd.ExecuteReader();
-
             List<Pedido> lista = new List<Pedido>();
-            while (lector.Read())
+            cnx.Open();
+            try
             {
-                Pedido pedido = new Pedido();
-                pedido.Id = lector.GetInt32(0);
-                pedido.Fecha = lector.GetDateTime(1);
-                pedido.Total = lector.GetDecimal(2);
-                pedido.IdEmpleado = lector.GetInt32(3);
-                pedido.IdProveedor = lector.GetInt32(4);
-                pedido.Activo = lector.GetBoolean(5);
-                lista.Add(pedido);
+                SqlDataReader lector = cmd.ExecuteReader();
+                while (lector.Read())
+                {
+                    Pedido pedido = new Pedido();
+                    pedido.Id = lector.GetInt32(0);
+                    pedido.Fecha = lector.GetDateTime(1);
+                    pedido.Total = lector.GetDecimal(2);
+                    pedido.IdEmpleado = lector.GetInt32(3);
+                    pedido.IdProveedor = lector.GetInt32(4);
+                    pedido.Activo = lector.GetBoolean(5);
+                    lista.Add(pedido);
+                }
             }
-            cnx.Close();
+            finally
+            {
+                cnx.Close();
+            }
             foreach (Pedido pedido in lista)
             {
                 pedido.EmpleadoA = new EmpleadoDAL().BuscarEmpleadoPorCodigo(pedido.IdEmpleado);

@@ -29,7 +29,10 @@ namespace DAL
             {
                 throw new Exception("Error SQL: " + ex.Message);
             }
-            cnn.Close();
+            finally
+            {
+                cnn.Close();
+            }
         }
         public void DeleteProducto(int codigo)
         {
@@ -51,7 +54,10 @@ namespace DAL
             {
                 throw new Exception("Error SQL: " + ex.Message);
             }
-            cnn.Close();
+            finally
+            {
+                cnn.Close();
+            }
         }
         /// <summary>
         /// Gives null when no product has the code, which the order and sale pages report.
@@ -86,19 +92,24 @@ namespace DAL
         /// </summary>
         private static List<Producto> SelectFactory(SqlConnection cnx, SqlCommand cmd)
         {
-            cnx.Open();
-            SqlDataReader lector = cmd.ExecuteReader();
-
             List<Producto> lista = new List<Producto>();
-            while (lector.Read())
+            cnx.Open();
+            try
             {
-                Producto producto = new Producto();
-                producto.Id = lector.GetInt32(0);
-                producto.Descripcion = lector.GetString(1);
-                producto.Precio = lector.GetDecimal(2);
-                lista.Add(producto);
+                SqlDataReader lector = cmd.ExecuteReader();
+                while (lector.Read())
+                {
+                    Producto producto = new Producto();
+                    producto.Id = lector.GetInt32(0);
+                    producto.Descripcion = lector.GetString(1);
+                    producto.Precio = lector.GetDecimal(2);
+                    lista.Add(producto);
+                }
             }
-            cnx.Close();
+            finally
+            {
+                cnx.Close();
+            }
             return lista;
         }
     }

@@ -30,7 +30,10 @@ namespace DAL
             {
                 throw new Exception("Error SQL: " + ex.Message);
             }
-            cnn.Close();
+            finally
+            {
+                cnn.Close();
+            }
         }
         public void DeleteProveedor(int codigo)
         {
@@ -52,7 +55,10 @@ namespace DAL
             {
                 throw new Exception("Error SQL: " + ex.Message);
             }
-            cnn.Close();
+            finally
+            {
+                cnn.Close();
+            }
         }
         public Proveedor BuscarProveedorPorCodigo(int codigo)
         {
@@ -83,20 +89,25 @@ namespace DAL
         /// </summary>
         private static List<Proveedor> SelectFactory(SqlConnection cnx, SqlCommand cmd)
         {
-            cnx.Open();
-            SqlDataReader lector = cmd.ExecuteReader();
-
             List<Proveedor> lista = new List<Proveedor>();
-            while (lector.Read())
+            cnx.Open();
+            try
             {
-                Proveedor proveedor = new Proveedor();
-                proveedor.Id = lector.GetInt32(0);
-                proveedor.Ruc = lector.GetString(1);
-                proveedor.RazonSocial = lector.GetString(2);
-                proveedor.Direccion = lector.GetString(3);
-                lista.Add(proveedor);
+                SqlDataReader lector = cmd.ExecuteReader();
+                while (lector.Read())
+                {
+                    Proveedor proveedor = new Proveedor();
+                    proveedor.Id = lector.GetInt32(0);
+                    proveedor.Ruc = lector.GetString(1);
+                    proveedor.RazonSocial = lector.GetString(2);
+                    proveedor.Direccion = lector.GetString(3);
+                    lista.Add(proveedor);
+                }
             }
-            cnx.Close();
+            finally
+            {
+                cnx.Close();
+            }
             return lista;
         }
     }

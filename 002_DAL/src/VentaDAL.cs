@@ -48,7 +48,10 @@ namespace DAL
             {
                 throw new Exception("Error SQL: " + ex.Message);
             }
-            cnn.Close();
+            finally
+            {
+                cnn.Close();
+            }
         }
         public List<Venta> BuscarVentas()
         {
@@ -77,19 +80,25 @@ namespace DAL
             cmd.Parameters.AddWithValue("@IdVenta", Id);
 
             cnn.Open();
-            SqlDataReader lector = cmd.ExecuteReader();
-            while (lector.Read())
+            try
             {
-                DetalleVenta det = new DetalleVenta();
-                det.IdVenta = lector.GetInt32(0);
-                det.IdProducto = lector.GetInt32(1);
-                det.Cantidad = lector.GetDecimal(2);
-                det.Precio = lector.GetDecimal(3);
-                det.Activo = lector.GetBoolean(4);
-                det.ProductoA = new Producto { Id = det.IdProducto, Descripcion = lector.GetString(5), Precio = lector.GetDecimal(6) };
-                venta.Detalle.Add(det);
+                SqlDataReader lector = cmd.ExecuteReader();
+                while (lector.Read())
+                {
+                    DetalleVenta det = new DetalleVenta();
+                    det.IdVenta = lector.GetInt32(0);
+                    det.IdProducto = lector.GetInt32(1);
+                    det.Cantidad = lector.GetDecimal(2);
+                    det.Precio = lector.GetDecimal(3);
+                    det.Activo = lector.GetBoolean(4);
+                    det.ProductoA = new Producto { Id = det.IdProducto, Descripcion = lector.GetString(5), Precio = lector.GetDecimal(6) };
+                    venta.Detalle.Add(det);
+                }
             }
-            cnn.Close();
+            finally
+            {
+                cnn.Close();
+            }
             return venta;
         }
         public List<Venta> BuscarPorCliente(string nombre)
@@ -108,22 +117,27 @@ namespace DAL
         /// </summary>
         private static List<Venta> SelectFactory(SqlConnection cnx, SqlCommand cmd)
         {
-            cnx.Open();
-            SqlDataReader lector = cmd.ExecuteReader();
-
             List<Venta> lista = new List<Venta>();
-            while (lector.Read())
+            cnx.Open();
+            try
             {
-                Venta venta = new Venta();
-                venta.Id = lector.GetInt32(0);
-                venta.Fecha = lector.GetDateTime(1);
-                venta.Total = lector.GetDecimal(2);
-                venta.IdEmpleado = lector.GetInt32(3);
-                venta.IdCliente = lector.GetInt32(4);
-                venta.Activo = lector.GetBoolean(5);
-                lista.Add(venta);
+                SqlDataReader lector = cmd.ExecuteReader();
+                while (lector.Read())
+                {
+                    Venta venta = new Venta();
+                    venta.Id = lector.GetInt32(0);
+                    venta.Fecha = lector.GetDateTime(1);
+                    venta.Total = lector.GetDecimal(2);
+                    venta.IdEmpleado = lector.GetInt32(3);
+                    venta.IdCliente = lector.GetInt32(4);
+                    venta.Activo = lector.GetBoolean(5);
+                    lista.Add(venta);
+                }
             }
-            cnx.Close();
+            finally
+            {
+                cnx.Close();
+            }
             foreach (Venta venta in lista)
             {
                 venta.EmpleadoA = new EmpleadoDAL().BuscarEmpleadoPorCodigo(venta.IdEmpleado);
