@@ -67,7 +67,8 @@ namespace DAL
 
             cmd.Parameters.AddWithValue("@Dni", dni);
 
-            return SelectFactory(cnn, cmd)[0];
+            List<Empleado> lista = SelectFactory(cnn, cmd);
+            return lista.Count > 0 ? lista[0] : null;
         }
         /// <summary>
         /// Maps columns by position: Id, NombreCompleto, Dni.

@@ -25,7 +25,9 @@ namespace Presentacion
                 TextBox TextBox1 = CreateUserWizard1.CreateUserStep.ContentTemplateContainer.FindControl("txtPersonal") as TextBox;
                 HiddenField hiCodEmpleado = CreateUserWizard1.CreateUserStep.ContentTemplateContainer.FindControl("hiCodEmpleado") as HiddenField;
 
-                Empleado empl = empBL.BuscarEmpleadoPorDni(int.Parse(txtDni.Text));
+                int dni;
+                Empleado empl = int.TryParse(txtDni.Text, out dni) ? empBL.BuscarEmpleadoPorDni(dni) : null;
+                if (empl == null) { TextBox1.Text = ""; hiCodEmpleado.Value = ""; return; }
                 TextBox1.Text = empl.NombreCompleto;
                 hiCodEmpleado.Value = empl.Id.ToString();
 

@@ -22,6 +22,9 @@
             Tipo: <asp:TextBox ID="TipoClienteTextBox" runat="server" Text='<%# Bind("TipoCliente") %>' ReadOnly="true" /><br />
             <asp:Button ID="UpdateButton" runat="server" CommandName="Update" Text="Guardar" OnClick="UpdateButton_Click" />
         </EditItemTemplate>
+        <ItemTemplate>
+            ¿Eliminar <%# HttpUtility.HtmlEncode(Eval("NombresComp")) %>? <asp:Button ID="DeleteButton" runat="server" Text="Eliminar" />
+        </ItemTemplate>
     </asp:FormView>
     <asp:ObjectDataSource ID="ObjectDataSource1" runat="server" TypeName="BL.ClienteBL" DataObjectTypeName="DOMINIO.Cliente"
         SelectMethod="BuscarClientePorCodigo" InsertMethod="Guardar" UpdateMethod="Guardar" DeleteMethod="DeleteCliente">

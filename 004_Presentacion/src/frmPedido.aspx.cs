@@ -25,9 +25,11 @@ namespace Presentacion
         private PedidoBL pedBL;
         private Pedido pedido;
         private DetallePedidoDAL detpedidoDAL;
-        public static int idProducto;
-        public static int idProveedor;
-        public static int idEmpleado;
+        private const string SinPedido = "Abra un pedido o pulse Nuevo";
+        // In the page's view state, so that each user's page keeps its own choices.
+        public int idProducto { get { return (int)(ViewState["idProducto"] ?? 0); } set { ViewState["idProducto"] = value; } }
+        public int idProveedor { get { return (int)(ViewState["idProveedor"] ?? 0); } set { ViewState["idProveedor"] = value; } }
+        public int idEmpleado { get { return (int)(ViewState["idEmpleado"] ?? 0); } set { ViewState["idEmpleado"] = value; } }
 
         protected void Page_Load(object sender, EventArgs e)
         {
@@ -42,6 +44,7 @@ namespace Presentacion
             txtFecha.Text = Convert.ToString(DateTime.Now);
             if (!Page.IsPostBack)
             {
+                Session.Remove("pedido");
                 if (acc != null)
                 {
                     if (acc.ToString() == "editar")
@@ -72,7 +75,7 @@ namespace Presentacion
         }
         private void PedidoDataBind(Pedido pedido)
         {
-            Cache.Insert("pedido", pedido);
+            Session["pedido"] = pedido;
             txtId.Text = pedido.Id.ToString();
             txtFecha.Text = pedido.Fecha.ToShortDateString();
 
@@ -116,7 +119,7 @@ namespace Presentacion
                 txtProductoPrec.Text = producto.Precio.ToString();
                 txtProductoCant.Text = "1";
 
-                Cache.Insert("producto", producto);
+                Session["producto"] = producto;
 
             }
             else
@@ -149,9 +152,10 @@ namespace Presentacion
         {
             if (txtProductoCant.Text != "")
             {
-                Producto producto = (Producto)Cache.Get("producto");
+                Producto producto = (Producto)Session["producto"];
 
                 producto = prodBL.BuscarProductoPorCodigo(idProducto);
+                if (producto == null) { lblMensaje.Text = "Ingrese un producto para agregarlo"; return; }
 
                 DetallePedido det = new DetallePedido
                 {
@@ -163,6 +167,7 @@ namespace Presentacion
 
                 };
                 NewMethod();
+                if (pedido == null) { lblMensaje.Text = SinPedido; return; }
                 var prod = pedido.Detalle.Where(det_ => det_.ProductoA.Id == producto.Id);
 
                 if (prod.SingleOrDefault() == null)
@@ -173,9 +178,9 @@ namespace Presentacion
                     gvDetalle.DataBind();
 
                     lblTotal.Text = pedido.Total.ToString();
-                    Cache.Insert("venta", pedido);
+                    Session["pedido"] = pedido;
 
-                    Cache.Remove("producto");
+                    Session.Remove("producto");
                     txtProductoId.Text = string.Empty;
                     txtProductoDesc.Text = string.Empty;
                     txtProductoCant.Text = string.Empty;
@@ -193,12 +198,13 @@ namespace Presentacion
 
         private void NewMethod()
         {
-            pedido = (Pedido)Cache.Get("pedido");
+            pedido = (Pedido)Session["pedido"];
         }
 
         protected void btnGuardar_Click(object sender, EventArgs e)
         {
-            Pedido pedido = (Pedido)Cache.Get("pedido");
+            Pedido pedido = (Pedido)Session["pedido"];
+            if (pedido == null) { lblMensaje.Text = SinPedido; return; }
 
             pedido.Id = int.Parse(txtId.Text);
             pedido.Fecha = System.DateTime.Now;
@@ -207,7 +213,7 @@ namespace Presentacion
             pedido.IdProveedor = idProveedor;
             pedido.Activo = Boolean.Parse("True");
 
-            List<DetallePedido> detQuitados = Cache.Get("Quitar detalles") as List<DetallePedido>;
+            List<DetallePedido> detQuitados = Session["Quitar detalles"] as List<DetallePedido>;
 
             pedBL.Guardar(pedido);
 
@@ -216,9 +222,10 @@ namespace Presentacion
 
         protected void btnBuscaProdId_Click(object sender, EventArgs e)
         {
-            if (txtProductoId.Text != "")
+            int codigo;
+            if (int.TryParse(txtProductoId.Text, out codigo))
             {
-                idProducto = int.Parse(txtProductoId.Text);
+                idProducto = codigo;
 
                 Producto producto = prodBL.BuscarProductoPorCodigo(idProducto);
                 ProductoDataBind(producto);
@@ -229,7 +236,8 @@ namespace Presentacion
 
         protected void btnDesactivar_Click(object sender, EventArgs e)
         {
-            Pedido pedido = (Pedido)Cache.Get("pedido");
+            Pedido pedido = (Pedido)Session["pedido"];
+            if (pedido == null) { lblMensaje.Text = SinPedido; return; }
 
             pedido.Id = int.Parse(txtId.Text);
             pedido.Fecha = System.DateTime.Now;
@@ -247,6 +255,7 @@ namespace Presentacion
         protected void gvDetalle_SelectedIndexChanged(object sender, EventArgs e)
         {
             NewMethod();
+            if (pedido == null) { lblMensaje.Text = SinPedido; return; }
             foreach (DetallePedido det in pedido.Detalle)
             {
                 if (det.IdProducto == int.Parse(gvDetalle.SelectedValue.ToString()))
@@ -262,8 +271,8 @@ namespace Presentacion
             gvDetalle.DataBind();
 
             lblTotal.Text = pedido.Total.ToString();
-            Cache.Insert("pedido", pedido);
-            Cache.Remove("producto");
+            Session["pedido"] = pedido;
+            Session.Remove("producto");
         }
 
         protected void Button1_Click(object sender, EventArgs e)
@@ -273,11 +282,12 @@ namespace Presentacion
 
         protected void gvDetalle_RowCommand(object sender, GridViewCommandEventArgs e)
         {
+            if (Session["pedido"] == null) { lblMensaje.Text = SinPedido; return; }
             int indice = int.Parse(e.CommandArgument.ToString());
 
             if (e.CommandName == "Quitar")
             {
-                Pedido pedido = Cache.Get("pedido") as Pedido;
+                Pedido pedido = Session["pedido"] as Pedido;
 
                 if (pedido.Id > 0) // si el pedido ya existe en la BD
                 {
@@ -292,11 +302,11 @@ namespace Presentacion
 
                 PedidoDataBind(pedido);
 
-                Cache.Insert("pedido", pedido);
+                Session["pedido"] = pedido;
             }
             else if (e.CommandName == "Actualizar")
             {
-                Pedido pedido = Cache.Get("pedido") as Pedido;
+                Pedido pedido = Session["pedido"] as Pedido;
 
                 // TOMAR EL NUEVO VALOR DEL CONTROL
                 TextBox txtCantidad = (TextBox)gvDetalle.Rows[indice].FindControl("gvCantPed");
@@ -309,7 +319,7 @@ namespace Presentacion
                 
                 PedidoDataBind(pedido);
                 
-                Cache.Insert("pedido", pedido);
+                Session["pedido"] = pedido;
             }
         }
     }

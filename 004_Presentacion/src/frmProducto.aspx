@@ -20,6 +20,9 @@
                 <asp:RequiredFieldValidator runat="server" ControlToValidate="PrecioTextBox" ErrorMessage="Ingrese el precio" Text="*" /><br />
             <asp:Button ID="UpdateButton" runat="server" CommandName="Update" Text="Guardar" />
         </EditItemTemplate>
+        <ItemTemplate>
+            ¿Eliminar <%# HttpUtility.HtmlEncode(Eval("Descripcion")) %>? <asp:Button ID="DeleteButton" runat="server" Text="Eliminar" />
+        </ItemTemplate>
     </asp:FormView>
     <asp:ValidationSummary ID="vsErrores" runat="server" />
     <asp:ObjectDataSource ID="ObjectDataSource1" runat="server" TypeName="BL.ProductoBL" DataObjectTypeName="DOMINIO.Producto"

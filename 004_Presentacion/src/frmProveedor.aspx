@@ -16,6 +16,9 @@
             Dirección: <asp:TextBox ID="DireccionTextBox" runat="server" Text='<%# Bind("Direccion") %>' /><br />
             <asp:Button ID="UpdateButton" runat="server" CommandName="Update" Text="Guardar" />
         </EditItemTemplate>
+        <ItemTemplate>
+            ¿Eliminar <%# HttpUtility.HtmlEncode(Eval("RazonSocial")) %>? <asp:Button ID="DeleteButton" runat="server" Text="Eliminar" />
+        </ItemTemplate>
     </asp:FormView>
     <asp:ObjectDataSource ID="ObjectDataSource1" runat="server" TypeName="BL.ProveedorBL" DataObjectTypeName="DOMINIO.Proveedor"
         SelectMethod="BuscarProveedorPorCodigo" InsertMethod="Guardar" UpdateMethod="Guardar" DeleteMethod="DeleteProveedor">

@@ -25,7 +25,9 @@ namespace Presentacion
                 {
                     FormView1.ChangeMode(FormViewMode.Edit);
                 }
-                if (acc.ToString() == "eliminar")
+                // The link shows the record; it is deleted when its Eliminar button posts back.
+                if (acc.ToString() == "eliminar") FormView1.ChangeMode(FormViewMode.ReadOnly);
+                if (acc.ToString() == "eliminar" && IsPostBack)
                 {
                     ObjectDataSource1.DataObjectTypeName = "";
                     ObjectDataSource1.Delete();

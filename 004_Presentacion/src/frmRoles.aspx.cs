@@ -20,9 +20,10 @@ namespace Presentacion
                 Object user = Request.QueryString["user"];
                 if (user != null) // PARA EVITAR ERRORES
                 {
-                    lblUsuario.Text = user.ToString();
+                    // The label writes its text as it is, so it holds the name HTML-encoded.
+                    lblUsuario.Text = HttpUtility.HtmlEncode(user.ToString());
                     // SELECCIONAR LOS ROLES QUE TIENE EL USUARIO
-                    string[] rolesUsuario = Roles.GetRolesForUser(lblUsuario.Text);
+                    string[] rolesUsuario = Roles.GetRolesForUser(user.ToString());
                     lbRolesForUser.DataSource = rolesUsuario;
                     lbRolesForUser.DataBind();
                     // SELECCIONAR TODOS LOS ROLES DEL SISTEMA
@@ -48,8 +49,8 @@ namespace Presentacion
             // PARA EVITAR ERROR DE ITEM SELECCIONADO
             if (lbRoles.SelectedItem != null)
             {
-                Roles.AddUserToRole(lblUsuario.Text, lbRoles.SelectedItem.Text);
-                Response.Redirect("AdminRoles.aspx?user=" + lblUsuario.Text);
+                Roles.AddUserToRole(HttpUtility.HtmlDecode(lblUsuario.Text), lbRoles.SelectedItem.Text);
+                Response.Redirect("AdminRoles.aspx?user=" + HttpUtility.HtmlDecode(lblUsuario.Text));
             }
         }
 
@@ -57,8 +58,8 @@ namespace Presentacion
         {
             if (lbRolesForUser.SelectedItem != null)
             {
-                Roles.RemoveUserFromRole(lblUsuario.Text, lbRolesForUser.SelectedItem.Text);
-                Response.Redirect("AdminRoles.aspx?user=" + lblUsuario.Text);
+                Roles.RemoveUserFromRole(HttpUtility.HtmlDecode(lblUsuario.Text), lbRolesForUser.SelectedItem.Text);
+                Response.Redirect("AdminRoles.aspx?user=" + HttpUtility.HtmlDecode(lblUsuario.Text));
             }
 
         }
@@ -68,7 +69,7 @@ namespace Presentacion
             if (!Roles.RoleExists(txtNewRol.Text))
             {
                 Roles.CreateRole(txtNewRol.Text);
-                Response.Redirect("AdminRoles.aspx?user=" + lblUsuario.Text);
+                Response.Redirect("AdminRoles.aspx?user=" + HttpUtility.HtmlDecode(lblUsuario.Text));
             }
             else
             {

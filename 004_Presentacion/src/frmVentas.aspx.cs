@@ -23,6 +23,7 @@ namespace Presentacion
 
         public static int idProducto, idCliente, idEmpleado, idVenta;
         int band = 0;
+        const string SinVenta = "Abra una venta o pulse Nuevo";
 
         protected void Page_Load(object sender, EventArgs e)
         {
@@ -39,6 +40,7 @@ namespace Presentacion
             txtFecha.Text = Convert.ToString(DateTime.Now);
             if (!this.Page.IsPostBack)
             {
+                Session.Remove("venta");
                 if (acc != null)
                 {
                     if (acc.ToString() == "editar")
@@ -147,8 +149,10 @@ namespace Presentacion
             if (txtProductoCant.Text != "")
             {
                 NewMethod();
+                if (venta == null) { lblMensaje.Text = SinVenta; return; }
                 Producto producto = (Producto)Session["producto"];
                 producto = prodBL.BuscarProductoPorCodigo(SessionId("idProducto"));
+                if (producto == null) { lblMensaje.Text = "Ingrese un producto para agregarlo"; return; }
 
                 detalle = new DetalleVenta()
                 {
@@ -199,6 +203,7 @@ namespace Presentacion
         protected void btnGuardar_Click(object sender, EventArgs e)
         {
             Venta venta = (Venta)Session["venta"];
+            if (venta == null) { lblMensaje.Text = SinVenta; return; }
 
             venta.Id = int.Parse(txtId.Text);
             venta.Fecha = DateTime.Now;
@@ -215,9 +220,9 @@ namespace Presentacion
 
         protected void btnBuscaProdId_Click(object sender, EventArgs e)
         {
-            if (txtProductoId.Text != "")
+            int idProducto;
+            if (int.TryParse(txtProductoId.Text, out idProducto))
             {
-                int idProducto = int.Parse(txtProductoId.Text);
                 Session["idProducto"] = idProducto;
                 Producto producto = prodBL.BuscarProductoPorCodigo(idProducto);
                 ProductoDataBind(producto);
@@ -229,6 +234,7 @@ namespace Presentacion
         protected void btnDesactivar_Click(object sender, EventArgs e)
         {
             Venta venta = (Venta)Session["venta"];
+            if (venta == null) { lblMensaje.Text = SinVenta; return; }
 
             venta.Id = int.Parse(txtId.Text);
             venta.Fecha = DateTime.Now;
@@ -246,6 +252,7 @@ namespace Presentacion
         {
             //hacer que desaparezca
             NewMethod();
+            if (venta == null) { lblMensaje.Text = SinVenta; return; }
             foreach(DetalleVenta d in venta.Detalle)
             {
                 if (d.IdProducto == int.Parse(gvDetalle.SelectedValue.ToString()))
@@ -278,6 +285,7 @@ namespace Presentacion
 
         protected void gvDetalle_RowCommand(object sender, GridViewCommandEventArgs e)
         {
+            if (Session["venta"] == null) { lblMensaje.Text = SinVenta; return; }
             int indice = int.Parse(e.CommandArgument.ToString());
 
             if (e.CommandName == "Quitar")

@@ -29,6 +29,8 @@ namespace Presentacion.Tests
             Assert.Contains("<td>20412345671</td><td>Cusco</td><td>rq@mail.pe</td><td>984000111</td><td>Juridico</td>", nav.Html);
 
             nav.Get("frmCliente.aspx?acc=eliminar&codigo=" + codigo);
+            Assert.Contains("¿Eliminar Rosa Quispe?", nav.Html);
+            nav.Post("DeleteButton=x");
             Assert.Equal("", Buscar(nav, "frmGestionarCliente.aspx", "Quispe"));
         }
 
@@ -60,6 +62,7 @@ namespace Presentacion.Tests
             Assert.Contains("<td>Chiclayo</td>", nav.Html);
 
             nav.Get("frmProveedor.aspx?acc=eliminar&codigo=" + codigo);
+            nav.Post("DeleteButton=x");
             Assert.Equal("", Buscar(nav, "frmGestionarProveedor.aspx", "Papelera"));
         }
 
@@ -82,6 +85,7 @@ namespace Presentacion.Tests
             Assert.Contains("Cuaderno A4", Navegador.EnRol("vendedor", "ventas").Get("frmListarProductos.aspx"));
 
             nav.Get("frmProducto.aspx?acc=eliminar&codigo=" + codigo);
+            nav.Post("DeleteButton=x");
             Assert.Equal("", Buscar(nav, "frmGestionarProducto.aspx", "Cuaderno"));
         }
 

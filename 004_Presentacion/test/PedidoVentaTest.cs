@@ -56,11 +56,37 @@ namespace Presentacion.Tests
             Assert.Equal(id, Regex.Match(nav.Html, Fila("IdVent", "Bodega Sol", "3", "disabled")).Groups[1].Value);
         }
 
+        [Fact]
+        public void CadaUsuarioArmaSuPropioPedido()
+        {
+            var uno = Navegador.EnRol("COMPRAS", "compras");
+            var otro = Navegador.EnRol("ALMACEN", "compras");
+            var almacen = Navegador.EnRol("almacenero", "almacen");
+            foreach (string producto in new[] { "Avena=2", "Trigo=3" })
+            {
+                almacen.Get("frmProducto.aspx");
+                almacen.Post("DescripcionTextBox=" + producto.Split('=')[0], "PrecioTextBox=" + producto.Split('=')[1], "InsertButton=x");
+            }
+            uno.Get("frmPedido.aspx?acc=nuevo");
+            otro.Get("frmPedido.aspx?acc=nuevo");
+            uno.Post("txtProductoBusca=Avena", "btnProductoBusca=x");
+            uno.PostBack("gvProducto", "Select$0");
+            otro.Post("txtProductoBusca=Trigo", "btnProductoBusca=x");
+            otro.PostBack("gvProducto", "Select$0");
+            Assert.Matches("lblTotal\">2.00<", uno.Post("txtProductoCant=1", "btnAgregar=x"));
+            Assert.Matches("lblTotal\">3.00<", otro.Post("txtProductoCant=1", "btnAgregar=x"));
+
+            uno.Get("frmPedido.aspx");
+            Assert.Contains("Abra un pedido o pulse Nuevo", uno.Post("btnGuardar=x"));
+        }
+
         // Adds three new products and the first again, then changes the second's quantity, removes the
         // third and saves: 2 x 9.50 + 3 x 12.00 = 55.00.
         static void Armar(Navegador nav, string cantidad, string documento, string uno, string dos, string tres)
         {
             nav.Post("btnAgregar=x");
+            Assert.Contains("Ingrese un producto para agregarlo", nav.Html);
+            nav.Post("txtProductoCant=1", "btnAgregar=x");
             Assert.Contains("Ingrese un producto para agregarlo", nav.Html);
             var almacen = Navegador.EnRol("almacenero", "almacen");
             foreach (string producto in new[] { uno + "=9.5", dos + "=12", tres + "=3" })

@@ -66,6 +66,8 @@ namespace Presentacion.Tests
         {
             var rrhh = Navegador.Como("RRHH");
             rrhh.Get("CrearUsuario.aspx");
+            rrhh.Post("txtDni=", "btnBuscarByDNI=x");
+            Assert.Contains("<h2>Crear usuario</h2>", rrhh.Html);
             rrhh.Post("txtDni=22222222", "btnBuscarByDNI=x");
             Assert.Contains("value=\"Carla Rios\"", rrhh.Html);
             rrhh.Post("UserName=crios", "Password=" + Navegador.Clave, "StepNextButtonButton=x");
@@ -98,6 +100,9 @@ namespace Presentacion.Tests
 
             rrhh.Post("lbRolesForUser=almacen", "btnQuitar=x");
             Assert.DoesNotMatch("lbRolesForUser.*>almacen<", rrhh.Html.Replace("\n", ""));
+
+            Navegador.Como("Tom&Jerry");
+            Assert.Contains(">Tom&amp;Jerry</span>", rrhh.Get("AdminRoles.aspx?user=Tom%26Jerry"));
         }
     }
 }
