@@ -166,7 +166,7 @@ namespace Presentacion
                     Activo = Boolean.Parse("True")
 
                 };
-                NewMethod();
+                CargarPedido();
                 if (pedido == null) { lblMensaje.Text = SinPedido; return; }
                 var prod = pedido.Detalle.Where(det_ => det_.ProductoA.Id == producto.Id);
 
@@ -196,7 +196,7 @@ namespace Presentacion
                 lblMensaje.Text = "Ingrese un producto para agregarlo";
         }
 
-        private void NewMethod()
+        private void CargarPedido()
         {
             pedido = (Pedido)Session["pedido"];
         }
@@ -254,7 +254,7 @@ namespace Presentacion
 
         protected void gvDetalle_SelectedIndexChanged(object sender, EventArgs e)
         {
-            NewMethod();
+            CargarPedido();
             if (pedido == null) { lblMensaje.Text = SinPedido; return; }
             foreach (DetallePedido det in pedido.Detalle)
             {

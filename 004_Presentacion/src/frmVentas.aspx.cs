@@ -148,7 +148,7 @@ namespace Presentacion
         {
             if (txtProductoCant.Text != "")
             {
-                NewMethod();
+                CargarVenta();
                 if (venta == null) { lblMensaje.Text = SinVenta; return; }
                 Producto producto = (Producto)Session["producto"];
                 producto = prodBL.BuscarProductoPorCodigo(SessionId("idProducto"));
@@ -189,7 +189,7 @@ namespace Presentacion
                 lblMensaje.Text="Ingrese un producto para agregarlo";
         }
 
-        private void NewMethod()
+        private void CargarVenta()
         {
             venta = (Venta)Session["venta"];
         }
@@ -251,7 +251,7 @@ namespace Presentacion
         protected void gvDetalle_SelectedIndexChanged(object sender, EventArgs e)
         {
             //hacer que desaparezca
-            NewMethod();
+            CargarVenta();
             if (venta == null) { lblMensaje.Text = SinVenta; return; }
             foreach(DetalleVenta d in venta.Detalle)
             {
