@@ -163,7 +163,7 @@ namespace Presentacion
                     IdProducto = producto.Id,
                     Cantidad = decimal.Parse(txtProductoCant.Text),
                     Precio = decimal.Parse(txtProductoPrec.Text),
-                    Activo = Boolean.Parse("True")
+                    Activo = true
 
                 };
                 CargarPedido();
@@ -211,9 +211,7 @@ namespace Presentacion
             pedido.Total = pedido.Detalle.Sum(dv => dv.Monto);
             pedido.IdEmpleado =idEmpleado ;
             pedido.IdProveedor = idProveedor;
-            pedido.Activo = Boolean.Parse("True");
-
-            List<DetallePedido> detQuitados = Session["Quitar detalles"] as List<DetallePedido>;
+            pedido.Activo = true;
 
             pedBL.Guardar(pedido);
 
@@ -244,7 +242,7 @@ namespace Presentacion
             pedido.Total = pedido.Detalle.Sum(dv => dv.Monto);
             pedido.IdEmpleado = idEmpleado;
             pedido.IdProveedor = idProveedor;
-            pedido.Activo = Boolean.Parse("False");
+            pedido.Activo = false;
 
 
             pedBL.Guardar(pedido);

@@ -91,7 +91,7 @@ namespace Presentacion
 
         private void Total(string total)
         {
-            Label lblTotalGrid = (Label)(gvDetalle.TemplateControl.FindControl(this.UniqueID + "lblTotalGrid") as Label);
+            Label lblTotalGrid = gvDetalle.TemplateControl.FindControl(this.UniqueID + "lblTotalGrid") as Label;
           
         }
 
@@ -160,7 +160,7 @@ namespace Presentacion
                     IdProducto = producto.Id,
                     Cantidad = decimal.Parse(txtProductoCant.Text),
                     Precio = decimal.Parse(txtProductoPrec.Text),
-                    Activo = bool.Parse("True")
+                    Activo = true
                 };
 
                 var result = from det in venta.Detalle where det.ProductoA.Id == producto.Id select det;
@@ -210,7 +210,7 @@ namespace Presentacion
             venta.Total = venta.Detalle.Sum(dv => dv.Monto);
             venta.IdEmpleado = SessionId("idEmpleado");
             venta.IdCliente = SessionId("idCliente");
-            venta.Activo = bool.Parse("True");
+            venta.Activo = true;
 
             ventBL.Guardar(venta);
           
@@ -241,7 +241,7 @@ namespace Presentacion
             venta.Total = venta.Detalle.Sum(dv => dv.Monto);
             venta.IdEmpleado = SessionId("idEmpleado");
             venta.IdCliente = SessionId("idCliente");
-            venta.Activo = bool.Parse("False");
+            venta.Activo = false;
 
             ventBL.Guardar(venta);
 
@@ -307,7 +307,7 @@ namespace Presentacion
             {
                   Venta venta = Session["venta"] as Venta;
 
-                 TextBox txtCantidad = (TextBox)(gvDetalle.Rows[indice].FindControl("txtCantGv") as TextBox);
+                 TextBox txtCantidad = gvDetalle.Rows[indice].FindControl("txtCantGv") as TextBox;
 
                 venta.Detalle[indice].Cantidad = decimal.Parse(txtCantidad.Text);
                
