@@ -22,13 +22,13 @@ namespace Presentacion
         {
             
                 TextBox txtDni = CreateUserWizard1.CreateUserStep.ContentTemplateContainer.FindControl("txtDni") as TextBox;
-                TextBox TextBox1 = CreateUserWizard1.CreateUserStep.ContentTemplateContainer.FindControl("txtPersonal") as TextBox;
+                TextBox txtPersonal = CreateUserWizard1.CreateUserStep.ContentTemplateContainer.FindControl("txtPersonal") as TextBox;
                 HiddenField hiCodEmpleado = CreateUserWizard1.CreateUserStep.ContentTemplateContainer.FindControl("hiCodEmpleado") as HiddenField;
 
                 int dni;
                 Empleado empl = int.TryParse(txtDni.Text, out dni) ? empBL.BuscarEmpleadoPorDni(dni) : null;
-                if (empl == null) { TextBox1.Text = ""; hiCodEmpleado.Value = ""; return; }
-                TextBox1.Text = empl.NombreCompleto;
+                if (empl == null) { txtPersonal.Text = ""; hiCodEmpleado.Value = ""; return; }
+                txtPersonal.Text = empl.NombreCompleto;
                 hiCodEmpleado.Value = empl.Id.ToString();
 
         }
@@ -46,13 +46,13 @@ namespace Presentacion
         protected void CreateUserWizard1_CreatedUser(object sender, EventArgs e)
         {
             TextBox txtDni = CreateUserWizard1.CreateUserStep.ContentTemplateContainer.FindControl("txtDni") as TextBox;
-            TextBox TextBox1 = CreateUserWizard1.CreateUserStep.ContentTemplateContainer.FindControl("txtPersonal") as TextBox;
+            TextBox txtPersonal = CreateUserWizard1.CreateUserStep.ContentTemplateContainer.FindControl("txtPersonal") as TextBox;
             HiddenField hiCodEmpleado = CreateUserWizard1.CreateUserStep.ContentTemplateContainer.FindControl("hiCodEmpleado") as HiddenField;
 
             System.Web.Profile.ProfileBase profile = System.Web.Profile.ProfileBase.Create(CreateUserWizard1.UserName, true);
             profile.SetPropertyValue("codEmpleado", hiCodEmpleado.Value);
             profile.SetPropertyValue("DNI", txtDni.Text);
-            profile.SetPropertyValue("Empleado", TextBox1.Text);
+            profile.SetPropertyValue("Empleado", txtPersonal.Text);
 
 
             profile.Save();

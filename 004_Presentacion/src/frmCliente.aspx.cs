@@ -52,36 +52,36 @@ namespace Presentacion
 
         protected void InsertButton_Click(object sender, EventArgs e)
         {
-            TextBox txt= FormView1.FindControl("TipoClienteTextBox") as TextBox;
-            TextBox txt2 = FormView1.FindControl("DniRucTextBox") as TextBox;
+            TextBox txtTipoCliente = FormView1.FindControl("TipoClienteTextBox") as TextBox;
+            TextBox txtDniRuc = FormView1.FindControl("DniRucTextBox") as TextBox;
             
-            if (txt2.Text.Length == 11)
+            if (txtDniRuc.Text.Length == 11)
             {
-                txt.Text = "Juridico";
+                txtTipoCliente.Text = "Juridico";
             }
-            else if (txt2.Text.Length == 8)
+            else if (txtDniRuc.Text.Length == 8)
             {
-                txt.Text = "Natural";
+                txtTipoCliente.Text = "Natural";
             }
             else
-                txt.Text = "";
+                txtTipoCliente.Text = "";
         }
 
         protected void UpdateButton_Click(object sender, EventArgs e)
         {
-            TextBox txt = FormView1.FindControl("TipoClienteTextBox") as TextBox;
-            TextBox txt2 = FormView1.FindControl("DniRucTextBox") as TextBox;
+            TextBox txtTipoCliente = FormView1.FindControl("TipoClienteTextBox") as TextBox;
+            TextBox txtDniRuc = FormView1.FindControl("DniRucTextBox") as TextBox;
 
-            if (txt2.Text.Length == 11)
+            if (txtDniRuc.Text.Length == 11)
             {
-                txt.Text = "Juridico";
+                txtTipoCliente.Text = "Juridico";
             }
-            else if (txt2.Text.Length == 8)
+            else if (txtDniRuc.Text.Length == 8)
             {
-                txt.Text = "Natural";
+                txtTipoCliente.Text = "Natural";
             }
             else
-                txt.Text = "";
+                txtTipoCliente.Text = "";
         }
     }
 
