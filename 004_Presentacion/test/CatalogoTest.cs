@@ -3,7 +3,7 @@ using Xunit;
 
 namespace Presentacion.Tests
 {
-    // Jobs 10 to 13 of JOBS.md: the list and form pages of customers, employees, suppliers, products.
+    // The list and form pages of customers, employees, suppliers, products.
     public class CatalogoTest
     {
         // The code that a list page's search by name finds, or "" when it finds none.

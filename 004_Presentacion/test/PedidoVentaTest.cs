@@ -3,7 +3,7 @@ using Xunit;
 
 namespace Presentacion.Tests
 {
-    // Jobs 14 and 15 of JOBS.md: an order and a sale made line by line, saved, listed, edited, deactivated.
+    // An order and a sale made line by line, saved, listed, edited, deactivated.
     public class PedidoVentaTest
     {
         [Fact]

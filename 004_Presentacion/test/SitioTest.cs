@@ -2,7 +2,7 @@ using Xunit;
 
 namespace Presentacion.Tests
 {
-    // Jobs 2 to 9 of JOBS.md, through the site as a browser uses it.
+    // Sign-in, accounts, profiles, users and roles, through the site as a browser uses it.
     public class SitioTest
     {
         [Fact]
